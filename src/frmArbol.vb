@@ -244,8 +244,8 @@ Public Class frmArbol
                                  drView(Constantes.Tablas.Descripcion.ToString).ToString.Trim(),
                                  Integer.Parse(drView(Constantes.General.Posicion.ToString).ToString),
                                  Integer.Parse(drView(Constantes.Tablas.IdRespuestaUsuario.ToString).ToString),
-                                 idTextoInt,
-                                 idAudioInt)
+                                 idAudioInt,
+                                 idTextoInt)
             If nodo Is Nothing Then
                 Dim add As Integer = Me.trvEnlaces.Nodes.Add(nuevoNodo)
             Else
