@@ -1,0 +1,164 @@
+Imports System.Data.OleDb
+
+Public Class FrmArbolTest
+    Implements IDisposable
+    Private ReadOnly ayuda As OleDbConnection = CrearBases()
+    Private ReadOnly formularios As New List(Of Form)
+
+    Private Function Mostrar() As frmArbol
+        Dim formulario As New frmArbol()
+        formularios.Add(formulario)
+        formulario.Show()
+        Return formulario
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each formulario As Form In formularios
+            formulario.Close()
+            formulario.Dispose()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Start_ShowsTheTreeOfTheDatabaseAndFillsTheWorkingArea()
+        Dim formulario = Mostrar()
+
+        ' Rows of another idTipoBase or idRecurso, and a row whose parent is missing, stay out.
+        Assert.Equal({"Clientes", "Clientes/Alta de cliente", "Facturas", "Facturas/Facturas pendientes"}, Ramas(formulario))
+        Assert.Equal(Screen.PrimaryScreen.WorkingArea, formulario.Bounds)
+        ' The tree keeps its designed share of the form's width (415 of 1008 and the borders).
+        Assert.InRange(Buscar(Of TreeView)(formulario, "trvEnlaces").Width / formulario.Width, 0.4, 0.42)
+    End Sub
+
+    <Fact>
+    Public Sub SelectingATopic_ShowsItsTitleHelpTextAndReply()
+        Dim formulario = Mostrar()
+        Dim arbol = Buscar(Of TreeView)(formulario, "trvEnlaces")
+        Dim titulo = Buscar(Of Label)(formulario, "lblPregunta")
+        Dim texto = Buscar(Of TextBox)(formulario, "txtRespuestaTexto")
+        Dim respuesta = Buscar(Of TextBox)(formulario, "txtRespuestaCliente")
+
+        arbol.SelectedNode = arbol.Nodes(1)
+        Assert.Equal("Arbol de Ayuda", titulo.Text)
+
+        ' IdTexto 21 and IdAudio 5 differ: the help text is IdTexto's.
+        arbol.SelectedNode = arbol.Nodes(0).Nodes(0)
+        Assert.Equal("Alta de cliente", titulo.Text)
+        Assert.Equal("Como dar de alta", texto.Text)
+        Assert.Equal("", respuesta.Text)
+        Assert.Equal(Color.Black, respuesta.ForeColor)
+
+        ' An IdTexto with no IdAudio.
+        arbol.SelectedNode = arbol.Nodes(0)
+        Assert.Equal("Clientes", titulo.Text)
+        Assert.Equal("Texto de ayuda. Segunda parte.", texto.Text)
+        Assert.Equal("https://ayuda.invalid/clientes", respuesta.Text)
+        Assert.Equal(Color.DarkRed, respuesta.ForeColor)
+
+        arbol.SelectedNode = arbol.Nodes(1)
+        Assert.Equal("Facturas", titulo.Text)
+        Assert.Equal("", texto.Text)
+        Assert.Equal("", respuesta.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Search_ShowsTheMatchesWithTheirAncestorsAndVerModificacionesBringsTheTreeBack()
+        Dim formulario = Mostrar()
+        Dim caja = Buscar(Of TextBox)(formulario, "txtBuscar")
+        Dim boton = Buscar(Of Button)(formulario, "cmdBuscar")
+        Dim noEncontrado = Buscar(Of Label)(formulario, "lblNoEncontrado")
+
+        caja.Text = "ALTA"
+        boton.PerformClick()
+        Assert.Equal({"Clientes", "Clientes/Alta de cliente"}, Ramas(formulario))
+        Assert.False(noEncontrado.Visible)
+
+        caja.Text = "pendientes"
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(caja, {New KeyPressEventArgs(ChrW(13))})
+        Assert.Equal({"Facturas", "Facturas/Facturas pendientes"}, Ramas(formulario))
+
+        caja.Text = "ninguno"
+        boton.PerformClick()
+        Assert.Empty(Ramas(formulario))
+        Assert.True(noEncontrado.Visible)
+
+        caja.Text = ""
+        boton.PerformClick()
+        Assert.True(noEncontrado.Visible)
+
+        Buscar(Of Button)(formulario, "Button1").PerformClick()
+        Assert.Equal(4, Ramas(formulario).Length)
+        Assert.False(noEncontrado.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub IrALaDireccion_OpensTheReply()
+        Dim script As String = IO.Path.Combine(IO.Path.GetTempPath(), "ArbolAyudaRespuesta.sh")
+        Dim marca As String = script & ".marca"
+        IO.File.Delete(marca)
+        IO.File.WriteAllText(script, "#!/bin/sh" & vbLf & "touch """ & marca & """" & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & script).WaitForExit()
+        Ejecutar(ayuda, "UPDATE TextoWebTraducido SET Texto='" & script & "' WHERE IdTexto=40")
+        Dim formulario = Mostrar()
+        Dim arbol = Buscar(Of TreeView)(formulario, "trvEnlaces")
+        arbol.SelectedNode = arbol.Nodes(1)
+        arbol.SelectedNode = arbol.Nodes(0)
+
+        Buscar(Of Button)(formulario, "Button2").PerformClick()
+
+        Dim limite As Date = Date.Now.AddSeconds(20)
+        While Not IO.File.Exists(marca) AndAlso Date.Now < limite
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.True(IO.File.Exists(marca))
+    End Sub
+
+    <Fact>
+    Public Sub Restrictions_DisableTheButtonOfTheStationUntilTheRowIsGone()
+        Ejecutar(ayuda, "INSERT INTO rvr_cartera_restrcccion VALUES('ArbolAyuda ','frmArbol','CM1','cmdBuscar')")
+        Dim formulario = Mostrar()
+        Dim colores As New ColorearNet(ayuda, "C", "M1", Llamador)
+
+        Assert.False(Buscar(Of Button)(formulario, "cmdBuscar").Enabled)
+        Assert.True(Buscar(Of Button)(formulario, "Button1").Enabled)
+        Assert.False(colores.ObtenerRestriccionModificar("frmArbol"))
+
+        Ejecutar(ayuda, "DELETE FROM rvr_cartera_restrcccion")
+        colores.AplicarRestricciones(formulario)
+        Assert.True(Buscar(Of Button)(formulario, "cmdBuscar").Enabled)
+        Assert.True(colores.ObtenerRestriccionModificar("frmArbol"))
+    End Sub
+
+    <Fact>
+    Public Sub HostedOpen_TranslatesAndShowsTheTreeOfTheCallersTipoBaseInOneWindow()
+        Dim llamador = CrearBase(Application.StartupPath & "/DTPDTP.accdb", "ArbolAyuda.sql", "INSERT INTO Traducciones VALUES('Buscar','Search'),('frmArbol','Help tree')")
+        Dim tamaño As New RedimensionarNet(llamador, "C", "M1")
+        Dim formulario = frmArbol.Instance(llamador, "C", "M1", tamaño, "en")
+        formularios.Add(formulario)
+        formulario.Show()
+
+        Assert.Equal("Help tree", formulario.Text)
+        Assert.Equal("Search", Buscar(Of Button)(formulario, "cmdBuscar").Text)
+        Assert.Equal("Salir", Buscar(Of Button)(formulario, "cmd_Salir").Text)
+        Assert.Equal({"Base DTP"}, Ramas(formulario))
+        Assert.Same(formulario, frmArbol.Instance(llamador, "C", "M1", tamaño, Traducido_))
+
+        Buscar(Of Button)(formulario, "cmd_Salir").PerformClick()
+        Dim nuevo = frmArbol.Instance(llamador, "C", "M1", tamaño, Traducido_)
+        formularios.Add(nuevo)
+        nuevo.Show()
+        Assert.NotSame(formulario, nuevo)
+        Assert.Equal("Buscar", Buscar(Of Button)(nuevo, "cmdBuscar").Text)
+    End Sub
+
+    <Fact>
+    Public Sub SearchBox_TurnsYellowWithTheFocus()
+        Dim formulario = Mostrar()
+        Dim caja = Buscar(Of TextBox)(formulario, "txtBuscar")
+
+        caja.Focus()
+        Assert.Equal(Color.Yellow, caja.BackColor)
+        Buscar(Of TreeView)(formulario, "trvEnlaces").Focus()
+        Assert.Equal(Color.White, caja.BackColor)
+    End Sub
+End Class
