@@ -127,6 +127,10 @@ Public Class FrmArbolTest
         colores.AplicarRestricciones(formulario)
         Assert.True(Buscar(Of Button)(formulario, "cmdBuscar").Enabled)
         Assert.True(colores.ObtenerRestriccionModificar("frmArbol"))
+
+        ' A caller whose name holds "campos" is restricted on the object Ficha_Campos.
+        Ejecutar(ayuda, "INSERT INTO rvr_cartera_restrcccion VALUES('Fichas ','Ficha_Campos','CM1','cmdBuscar')")
+        Assert.False(New ColorearNet(ayuda, "C", "M1", "Fichas - Campos").ObtenerRestriccionModificar("frmArbol"))
     End Sub
 
     <Fact>
