@@ -93,26 +93,28 @@ Public Class FrmArbolTest
 
     <Fact>
     Public Sub IrALaDireccion_OpensTheReply()
-        Dim script As String = IO.Path.Combine(IO.Path.GetTempPath(), "ArbolAyudaRespuesta.sh")
-        Dim marca As String = script & ".marca"
+        ' An xdg-open of the test's own first on PATH writes down its argument.
+        Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "ArbolAyudaAbrir")
+        Dim marca As String = IO.Path.Combine(carpeta, "abierto")
+        Dim ruta As String = Environment.GetEnvironmentVariable("PATH")
+        IO.Directory.CreateDirectory(carpeta)
         IO.File.Delete(marca)
-        IO.File.WriteAllText(script, "#!/bin/sh" & vbLf & "touch """ & marca & """" & vbLf)
-        Diagnostics.Process.Start("chmod", "+x " & script).WaitForExit()
-        Dim respuesta As New OleDbCommand("UPDATE TextoWebTraducido SET Texto=? WHERE IdTexto=40", ayuda)
-        respuesta.Parameters.AddWithValue("?", script)
-        respuesta.ExecuteNonQuery()
+        IO.File.WriteAllText(IO.Path.Combine(carpeta, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & marca & ".parte"" && mv """ & marca & ".parte"" """ & marca & """" & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & IO.Path.Combine(carpeta, "xdg-open")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", carpeta & ":" & ruta)
         Dim formulario = Mostrar()
         Dim arbol = Buscar(Of TreeView)(formulario, "trvEnlaces")
         arbol.SelectedNode = arbol.Nodes(1)
         arbol.SelectedNode = arbol.Nodes(0)
 
         Buscar(Of Button)(formulario, "Button2").PerformClick()
+        Environment.SetEnvironmentVariable("PATH", ruta)
 
         Dim limite As Date = Date.Now.AddSeconds(20)
         While Not IO.File.Exists(marca) AndAlso Date.Now < limite
             Threading.Thread.Sleep(100)
         End While
-        Assert.True(IO.File.Exists(marca))
+        Assert.Equal("https://ayuda.invalid/clientes", IO.File.ReadAllText(marca).Trim())
     End Sub
 
     <Fact>
