@@ -37,6 +37,28 @@ Public Module BasesPrueba
         Return New ConexionNet(conexion).GrabacionBD(sql)
     End Function
 
+    ''' <summary>
+    ''' Puts a shell script of the test's own, named as a program that the code starts, in carpeta,
+    ''' and carpeta first on PATH.
+    ''' </summary>
+    Public Sub ProgramaPropio(ByVal carpeta As String, ByVal nombre As String, ByVal orden As String)
+        Dim programa As String = IO.Path.Combine(carpeta, nombre)
+        IO.Directory.CreateDirectory(carpeta)
+        IO.File.WriteAllText(programa, "#!/bin/sh" & vbLf & orden & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & programa).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", carpeta & ":" & Environment.GetEnvironmentVariable("PATH"))
+    End Sub
+
+    ''' <summary>
+    ''' Waits up to 20 seconds for what a program started in the background does.
+    ''' </summary>
+    Public Sub Esperar(ByVal hecho As Func(Of Boolean))
+        Dim limite As Date = Date.Now.AddSeconds(20)
+        While Not hecho() AndAlso Date.Now < limite
+            Threading.Thread.Sleep(50)
+        End While
+    End Sub
+
     Public Function Buscar(Of T As Control)(ByVal formulario As Form, ByVal nombre As String) As T
         Return CType(formulario.Controls.Find(nombre, True)(0), T)
     End Function

@@ -97,11 +97,8 @@ Public Class FrmArbolTest
         Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "ArbolAyudaAbrir")
         Dim marca As String = IO.Path.Combine(carpeta, "abierto")
         Dim ruta As String = Environment.GetEnvironmentVariable("PATH")
-        IO.Directory.CreateDirectory(carpeta)
+        ProgramaPropio(carpeta, "xdg-open", "echo ""$1"" > """ & marca & ".parte"" && mv """ & marca & ".parte"" """ & marca & """")
         IO.File.Delete(marca)
-        IO.File.WriteAllText(IO.Path.Combine(carpeta, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & marca & ".parte"" && mv """ & marca & ".parte"" """ & marca & """" & vbLf)
-        Diagnostics.Process.Start("chmod", "+x " & IO.Path.Combine(carpeta, "xdg-open")).WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", carpeta & ":" & ruta)
         Dim formulario = Mostrar()
         Dim arbol = Buscar(Of TreeView)(formulario, "trvEnlaces")
         arbol.SelectedNode = arbol.Nodes(1)
@@ -110,10 +107,7 @@ Public Class FrmArbolTest
         Buscar(Of Button)(formulario, "Button2").PerformClick()
         Environment.SetEnvironmentVariable("PATH", ruta)
 
-        Dim limite As Date = Date.Now.AddSeconds(20)
-        While Not IO.File.Exists(marca) AndAlso Date.Now < limite
-            Threading.Thread.Sleep(100)
-        End While
+        Esperar(Function() IO.File.Exists(marca))
         Assert.Equal("https://ayuda.invalid/clientes", IO.File.ReadAllText(marca).Trim())
     End Sub
 

@@ -12,13 +12,10 @@ Public Class NarradoresTest
     Private ReadOnly ruta As String = Environment.GetEnvironmentVariable("PATH")
 
     Public Sub New()
-        IO.Directory.CreateDirectory(carpeta)
+        ProgramaPropio(carpeta, "espeak-ng", "cat > ""$0.$$.parte"" && mv ""$0.$$.parte"" ""$0.$$.dicho""")
         For Each archivo As String In IO.Directory.GetFiles(carpeta, "*.dicho")
             IO.File.Delete(archivo)
         Next
-        IO.File.WriteAllText(IO.Path.Combine(carpeta, "espeak-ng"), "#!/bin/sh" & vbLf & "cat > ""$0.$$.parte"" && mv ""$0.$$.parte"" ""$0.$$.dicho""" & vbLf)
-        Diagnostics.Process.Start("chmod", "+x " & IO.Path.Combine(carpeta, "espeak-ng")).WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", carpeta & ":" & ruta)
         Ejecutar(ayuda, "INSERT INTO Acceso(id_nodo, texto_ayuda) VALUES(7,'Texto hablado')")
         IO.File.Delete(copia)
     End Sub
@@ -31,10 +28,7 @@ Public Class NarradoresTest
     ''' What was spoken, once something was, and a moment later.
     ''' </summary>
     Private Function Dicho() As String()
-        Dim limite As Date = Date.Now.AddSeconds(20)
-        While IO.Directory.GetFiles(carpeta, "*.dicho").Length = 0 AndAlso Date.Now < limite
-            Threading.Thread.Sleep(50)
-        End While
+        Esperar(Function() IO.Directory.GetFiles(carpeta, "*.dicho").Length > 0)
         Threading.Thread.Sleep(300)
         Return Array.ConvertAll(IO.Directory.GetFiles(carpeta, "*.dicho"), AddressOf IO.File.ReadAllText)
     End Function
