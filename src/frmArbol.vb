@@ -211,6 +211,7 @@ Public Class frmArbol
             ' Fill creates the table under Constantes.Respuesta, the name CargarArbol reads it by.
             Respuesta.Reset()
             Dim registros As Integer = dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
+            conexion.Close()
         End If
     End Sub
     ''' <summary>
@@ -322,6 +323,7 @@ Public Class frmArbol
                 texto &= registro.Item(Constantes.Tablas.Texto.ToString)
             End While
             registro.Close()
+            conexion.Close()
         End If
         Return texto
     End Function
@@ -345,6 +347,7 @@ Public Class frmArbol
                 texto &= registro.Item(Constantes.Tablas.Texto.ToString)
             End While
             registro.Close()
+            conexion.Close()
         End If
         Return texto
     End Function
@@ -389,10 +392,14 @@ Public Class frmArbol
                 Dim descripcion As String = registro.Item(Constantes.Tablas.Descripcion.ToString)
                 Dim idTexto As Integer = IIf(IsDBNull(registro.Item(Constantes.Tablas.IdTexto.ToString)), -1, registro.Item(Constantes.Tablas.IdTexto.ToString))
                 Dim idAudio As Integer = IIf(IsDBNull(registro.Item(Constantes.Tablas.IdAudio.ToString)), -1, registro.Item(Constantes.Tablas.IdAudio.ToString))
+                Dim idRespuesta As Integer = registro.Item(Constantes.Tablas.IdRespuestaUsuario.ToString)
                 ' The values are positional, so their order must match the column order of
-                ' ArbolAyudaBusqueda. A null text or audio id is stored as -1.
-                Dim sentenciaInsert As String = "INSERT INTO " + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + " values(" + idPadre.ToString + "," + idArbolAyuda.ToString + ",'" + Replace(descripcion, "'", "''") + "'," + 1.ToString + "," + idTexto.ToString + "," + idAudio.ToString + ",0)"
-                Dim rowsAffInsert As Integer = accesoDatos.GrabacionBD(sentenciaInsert)
+                ' ArbolAyudaBusqueda. A null text or audio id is stored as -1. A match already
+                ' copied as the ancestor of an earlier match is not inserted again.
+                Dim sentenciaInsert As String = "INSERT INTO " + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + " values(" + idPadre.ToString + "," + idArbolAyuda.ToString + ",'" + Replace(descripcion, "'", "''") + "'," + 1.ToString + "," + idTexto.ToString + "," + idAudio.ToString + "," + idRespuesta.ToString + ")"
+                If Not ExisteNodoPadre(idArbolAyuda) Then
+                    Dim rowsAffInsert As Integer = accesoDatos.GrabacionBD(sentenciaInsert)
+                End If
                 ' Parent 0 marks a root, so the walk up the ancestry stops there.
                 If idPadre > 0 Then
                     ' This check keeps an ancestor shared by several matches from being copied
@@ -403,6 +410,7 @@ Public Class frmArbol
                 End If
             End While
             registro.Close()
+            conexion.Close()
         End If
     End Sub
     Public Function ExisteNodoPadre(ByVal idPadre As Integer) As Boolean
@@ -417,6 +425,8 @@ Public Class frmArbol
             If registro.Read Then
                 existe = True
             End If
+            registro.Close()
+            conexion.Close()
         End If
         Return existe
     End Function
@@ -438,7 +448,8 @@ Public Class frmArbol
                 Dim descripcion As String = registro.Item(Constantes.Tablas.Descripcion.ToString)
                 Dim idTexto As Integer = IIf(IsDBNull(registro.Item(Constantes.Tablas.IdTexto.ToString)), -1, registro.Item(Constantes.Tablas.IdTexto.ToString))
                 Dim idAudio As Integer = IIf(IsDBNull(registro.Item(Constantes.Tablas.IdAudio.ToString)), -1, registro.Item(Constantes.Tablas.IdAudio.ToString))
-                Dim sentenciaInsert As String = "INSERT INTO " + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + " values(" + idPadre2.ToString + "," + idArbolAyuda.ToString + ",'" + Replace(descripcion, "'", "''") + "'," + 1.ToString + "," + idTexto.ToString + "," + idAudio.ToString + ",0)"
+                Dim idRespuesta As Integer = registro.Item(Constantes.Tablas.IdRespuestaUsuario.ToString)
+                Dim sentenciaInsert As String = "INSERT INTO " + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + " values(" + idPadre2.ToString + "," + idArbolAyuda.ToString + ",'" + Replace(descripcion, "'", "''") + "'," + 1.ToString + "," + idTexto.ToString + "," + idAudio.ToString + "," + idRespuesta.ToString + ")"
                 Dim rowsAffInsert As Integer = accesoDatos.GrabacionBD(sentenciaInsert)
                 If idPadre2 > 0 Then
                     If Not ExisteNodoPadre(idPadre2) Then
@@ -447,6 +458,7 @@ Public Class frmArbol
                 End If
             End If
             registro.Close()
+            conexion.Close()
         End If
 
     End Sub
@@ -463,6 +475,7 @@ Public Class frmArbol
             Respuesta = New DataSet(Constantes.Respuesta.ToString)
             Respuesta.Reset()
             Dim registros As Integer = dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
+            conexion.Close()
         End If
     End Sub
 

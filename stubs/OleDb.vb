@@ -152,7 +152,8 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         Public Function Fill(ByVal dataSet As DataSet, ByVal tabla As String) As Integer
-            Using adaptador As New SqliteDataAdapter(comando.Preparar())
+            ' The command is disposed too: an unfinished statement would keep Close from closing.
+            Using sqlite As SqliteCommand = comando.Preparar(), adaptador As New SqliteDataAdapter(sqlite)
                 Return adaptador.Fill(dataSet, tabla)
             End Using
         End Function

@@ -59,6 +59,17 @@ Public Module BasesPrueba
         End While
     End Sub
 
+    ''' <summary>
+    ''' How many files that this process holds open are the help database: one for each open
+    ''' connection to it.
+    ''' </summary>
+    Public Function Abiertas() As Integer
+        Dim info As New Diagnostics.ProcessStartInfo("find", "/proc/" & Diagnostics.Process.GetCurrentProcess().Id & "/fd -lname *ArbolAyuda.accdb") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using find As Diagnostics.Process = Diagnostics.Process.Start(info)
+            Return find.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+        End Using
+    End Function
+
     Public Function Buscar(Of T As Control)(ByVal formulario As Form, ByVal nombre As String) As T
         Return CType(formulario.Controls.Find(nombre, True)(0), T)
     End Function

@@ -9,6 +9,9 @@ Public Class FrmArbolTest
         Dim formulario As New frmArbol()
         formularios.Add(formulario)
         formulario.Show()
+        ' What earlier forms left behind is finalised now, not while a test counts connections.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Return formulario
     End Function
 
@@ -37,6 +40,7 @@ Public Class FrmArbolTest
         Dim titulo = Buscar(Of Label)(formulario, "lblPregunta")
         Dim texto = Buscar(Of TextBox)(formulario, "txtRespuestaTexto")
         Dim respuesta = Buscar(Of TextBox)(formulario, "txtRespuestaCliente")
+        Dim conexiones As Integer = Abiertas()
 
         arbol.SelectedNode = arbol.Nodes(1)
         Assert.Equal("Arbol de Ayuda", titulo.Text)
@@ -59,6 +63,7 @@ Public Class FrmArbolTest
         Assert.Equal("Facturas", titulo.Text)
         Assert.Equal("", texto.Text)
         Assert.Equal("", respuesta.Text)
+        Assert.Equal(conexiones, Abiertas())
     End Sub
 
     <Fact>
@@ -67,11 +72,22 @@ Public Class FrmArbolTest
         Dim caja = Buscar(Of TextBox)(formulario, "txtBuscar")
         Dim boton = Buscar(Of Button)(formulario, "cmdBuscar")
         Dim noEncontrado = Buscar(Of Label)(formulario, "lblNoEncontrado")
+        Dim arbol = Buscar(Of TreeView)(formulario, "trvEnlaces")
+        Dim respuesta = Buscar(Of TextBox)(formulario, "txtRespuestaCliente")
+        Dim conexiones As Integer = Abiertas()
 
         caja.Text = "ALTA"
         boton.PerformClick()
         Assert.Equal({"Clientes", "Clientes/Alta de cliente"}, Ramas(formulario))
         Assert.False(noEncontrado.Visible)
+        ' An ancestor of a match, and then a match, keep their reply.
+        arbol.SelectedNode = arbol.Nodes(0).Nodes(0)
+        arbol.SelectedNode = arbol.Nodes(0)
+        Assert.Equal("https://ayuda.invalid/clientes", respuesta.Text)
+        caja.Text = "Clientes"
+        boton.PerformClick()
+        arbol.SelectedNode = arbol.Nodes(0)
+        Assert.Equal("https://ayuda.invalid/clientes", respuesta.Text)
 
         caja.Text = "pendientes"
         GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(caja, {New KeyPressEventArgs(ChrW(13))})
@@ -89,6 +105,7 @@ Public Class FrmArbolTest
         Buscar(Of Button)(formulario, "Button1").PerformClick()
         Assert.Equal(4, Ramas(formulario).Length)
         Assert.False(noEncontrado.Visible)
+        Assert.Equal(conexiones, Abiertas())
     End Sub
 
     <Fact>
