@@ -550,6 +550,7 @@ Public Class ColorearNet
                                 imagen.Load(Application.StartupPath & "\Imagenes\Fondos\" & dr.Item("ImagenFondo"))
                             End If
                         End If
+                        dr.Close()
                     End If
 
                 End If
@@ -680,6 +681,7 @@ Public Class ColorearNet
                                 imagen.Load(Application.StartupPath & "\Imagenes\Fondos\" & dr.Item("ImagenFondo"))
                             End If
                         End If
+                        dr.Close()
                     End If
 
                 End If
@@ -807,6 +809,8 @@ Public Class ColorearNet
                     dr.Close()
                     conClass.GrabacionBD("insert into cxc_csqs values(" & indice & ",""" & Replace(Ctx, Chr(34), Chr(39), 1) & """)")
                     indice += 1
+                Else
+                    dr.Close()
                 End If
             End If
 
@@ -817,12 +821,13 @@ Public Class ColorearNet
     Private Function Grabarcsqven() As Boolean
         Dim iRst As Boolean = True
         Dim conClass As ConexionNet = New ConexionNet(Me.Conexion)
-        Dim dr As OleDbDataReader = conClass.ConsultaBD("Select * from Mensajes_Ayuda_Cabeceras where Formulario=" & Me.NombreLlamador & """")
+        Dim dr As OleDbDataReader = conClass.ConsultaBD("Select * from Mensajes_Ayuda_Cabeceras where Formulario=""" & Me.NombreLlamador & """")
         If dr.Read Then
             iRst = False
         Else
-            Dim ds As Integer = conClass.GrabacionBD("Insert Into msjser Values(0,0,0,0," & Me.NombreLlamador & ")")
+            Dim ds As Integer = conClass.GrabacionBD("Insert Into msjser Values(0,0,0,0,""" & Me.NombreLlamador & """)")
         End If
+        dr.Close()
         Return iRst
     End Function
     ''' <summary>
