@@ -100,7 +100,7 @@ Public Class NarradorTexto
                             Dim ree As Process = Process.Start(Application.StartupPath & "\mscht.exe")
                         End If
                     Catch exx As Exception
-
+                        MsgBox(exx.Message)
                     End Try
                 End If
             End If
