@@ -228,12 +228,7 @@ Public Class ColorearNet
     ''' counting from 1.
     ''' </summary>
     Public Function ObtenerIndicecol() As Integer
-        Dim vSql As String
-        Dim dtrDM As OleDbCommand = New OleDbCommand
-        Dim dtrDR As OleDbDataReader = Nothing
-
-        Dim iR As Integer = 1
-        Return iR
+        Return 1
     End Function
     Private Sub Extraercoloresctx(iOk As Integer)
         Dim vSql As String
@@ -725,7 +720,7 @@ Public Class ColorearNet
             If dtrDR IsNot Nothing Then dtrDR.Close()
             dtrDM = New OleDbCommand(vSql, Me.Conexion)
             dtrDM.Parameters.AddWithValue("?", Me.NombreDisco & Me.Procedimiento)
-            Dim ds = dtrDM.ExecuteNonQuery()
+            dtrDM.ExecuteNonQuery()
         Catch ex As Exception
         End Try
         If dtrDM IsNot Nothing Then dtrDM.Dispose()
@@ -744,16 +739,12 @@ Public Class ColorearNet
 
         Else
             If TypeOf cntrl Is DataGridView Then
-                lista = New DataGridView
                 lista = CType(cntrl, DataGridView)
-                Try
-                    For Each dgrv As DataGridViewColumn In lista.Columns
-                        If dgrv.HeaderText.Length > 0 Then
-                            GuradavalorColumnas(dgrv.HeaderText)
-                        End If
-                    Next
-                Finally
-                End Try
+                For Each dgrv As DataGridViewColumn In lista.Columns
+                    If dgrv.HeaderText.Length > 0 Then
+                        GuradavalorColumnas(dgrv.HeaderText)
+                    End If
+                Next
             Else
                 If cntrl.Text.Length > 0 Then
                     GuradavalorColumnas(cntrl.Text)
@@ -825,7 +816,7 @@ Public Class ColorearNet
         If dr.Read Then
             iRst = False
         Else
-            Dim ds As Integer = conClass.GrabacionBD("Insert Into msjser Values(0,0,0,0,""" & Me.NombreLlamador & """)")
+            conClass.GrabacionBD("Insert Into msjser Values(0,0,0,0,""" & Me.NombreLlamador & """)")
         End If
         dr.Close()
         Return iRst

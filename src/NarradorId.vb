@@ -18,7 +18,7 @@ Public Class NarradorId
                 Dim synthesizer As New SpeechSynthesizer()
                 synthesizer.SelectVoice("Microsoft Helen Desktop")
                 synthesizer.Rate = 0
-                Dim prompt As Prompt = synthesizer.SpeakAsync(id)
+                synthesizer.SpeakAsync(id)
             End If
 
         Catch ex As Exception
@@ -43,7 +43,7 @@ Public Class NarradorId
                             End If
                         End While
                         If System.IO.File.Exists(Application.StartupPath & "\mscht.exe") Then
-                            Dim ree As Process = Process.Start(Application.StartupPath & "\mscht.exe")
+                            Process.Start(Application.StartupPath & "\mscht.exe")
                         End If
                     Catch exx As Exception
                         MsgBox(exx.Message)

@@ -71,7 +71,7 @@ Public Class NarradorTexto
             If audio.Length > 0 Then
                 ' The node is marked as read before the voice is selected, so it is marked even
                 ' when speaking fails.
-                Dim resu As Boolean = ejecutarComando()
+                ejecutarComando()
                 Dim synthesizer As New SpeechSynthesizer()
                 synthesizer.SelectVoice("Microsoft Helen Desktop")
                 synthesizer.Rate = 0
@@ -85,7 +85,7 @@ Public Class NarradorTexto
                         Dim p As New Process()
                         p.StartInfo.FileName = Application.StartupPath & "\mspch.exe"
                         AddHandler p.Exited, AddressOf myprocess_Exited
-                        Dim iniciado As Boolean = p.Start()
+                        p.Start()
                         resp = True
                         ' Blocks the calling thread, checking every 10 ms, until the installer
                         ' exits.
@@ -97,7 +97,7 @@ Public Class NarradorTexto
                             End If
                         End While
                         If System.IO.File.Exists(Application.StartupPath & "\mscht.exe") Then
-                            Dim ree As Process = Process.Start(Application.StartupPath & "\mscht.exe")
+                            Process.Start(Application.StartupPath & "\mscht.exe")
                         End If
                     Catch exx As Exception
                         MsgBox(exx.Message)
@@ -136,7 +136,6 @@ Public Class NarradorTexto
     ''' the connection.
     ''' </summary>
     Public Function AbrirConexionNuevo(ByRef conexion As OleDb.OleDbConnection) As Boolean
-        Dim dat As OleDb.OleDbDataAdapter = Nothing
         Dim cadena As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Application.StartupPath & "\Contenido\ArbolAyuda.accdb;Persist Security Info=True;Jet OLEDB:Database Password=DB_PASSWORD_PLACEHOLDER"
         conexion = New OleDb.OleDbConnection(cadena)
         Dim conex As Boolean = True

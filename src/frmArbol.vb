@@ -94,7 +94,7 @@ Public Class frmArbol
             End If
             conexion.Close()
         Catch ex As Exception
-            Dim proc = Process.Start(Application.StartupPath + Constantes.RutaCreacionBDDefecto)
+            Process.Start(Application.StartupPath + Constantes.RutaCreacionBDDefecto)
         End Try
     End Sub
     Public Function obtenerNombreBD() As String
@@ -210,7 +210,7 @@ Public Class frmArbol
             Respuesta = New DataSet(Constantes.Respuesta.ToString)
             ' Fill creates the table under Constantes.Respuesta, the name CargarArbol reads it by.
             Respuesta.Reset()
-            Dim registros As Integer = dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
+            dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
             conexion.Close()
         End If
     End Sub
@@ -248,9 +248,9 @@ Public Class frmArbol
                                  idAudioInt,
                                  idTextoInt)
             If nodo Is Nothing Then
-                Dim add As Integer = Me.trvEnlaces.Nodes.Add(nuevoNodo)
+                Me.trvEnlaces.Nodes.Add(nuevoNodo)
             Else
-                Dim add As Integer = nodo.Nodes.Add(nuevoNodo)
+                nodo.Nodes.Add(nuevoNodo)
             End If
             CargarArbol(Integer.Parse(drView(Constantes.Tablas.IdArbolAyuda.ToString).ToString), nuevoNodo)
         Next
@@ -261,7 +261,6 @@ Public Class frmArbol
     ''' open error is swallowed and reported only as False.
     ''' </summary>
     Public Function AbrirConexionNuevo(ByRef conexion As OleDbConnection) As Boolean
-        Dim adaptador As OleDbDataAdapter = Nothing
         Dim cadenaConexion As String = ProveedorAccess + Data.DataDirectory + ConexionNet.StringADO
         conexion = New OleDbConnection(cadenaConexion)
         Dim conectado = True
@@ -383,7 +382,7 @@ Public Class frmArbol
         Dim conexion As OleDbConnection = Nothing
         If AbrirConexionNuevo(conexion) = True Then
             accesoDatos = New ConexionNet(conexion)
-            Dim rowsAffected As Integer = accesoDatos.GrabacionBD("DELETE FROM [" + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + "]")
+            accesoDatos.GrabacionBD("DELETE FROM [" + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + "]")
             Dim sentencia As String = "SELECT * FROM " + tablaRespuesta + Constantes.WhereTildado + Constantes.Tablas.Descripcion.ToString + " like '%" + Replace(texto, "'", "''") + "%'"
             Dim registro As OleDbDataReader = accesoDatos.ConsultaBD(sentencia)
             While registro.Read
@@ -398,7 +397,7 @@ Public Class frmArbol
                 ' copied as the ancestor of an earlier match is not inserted again.
                 Dim sentenciaInsert As String = "INSERT INTO " + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + " values(" + idPadre.ToString + "," + idArbolAyuda.ToString + ",'" + Replace(descripcion, "'", "''") + "'," + 1.ToString + "," + idTexto.ToString + "," + idAudio.ToString + "," + idRespuesta.ToString + ")"
                 If Not ExisteNodoPadre(idArbolAyuda) Then
-                    Dim rowsAffInsert As Integer = accesoDatos.GrabacionBD(sentenciaInsert)
+                    accesoDatos.GrabacionBD(sentenciaInsert)
                 End If
                 ' Parent 0 marks a root, so the walk up the ancestry stops there.
                 If idPadre > 0 Then
@@ -450,7 +449,7 @@ Public Class frmArbol
                 Dim idAudio As Integer = IIf(IsDBNull(registro.Item(Constantes.Tablas.IdAudio.ToString)), -1, registro.Item(Constantes.Tablas.IdAudio.ToString))
                 Dim idRespuesta As Integer = registro.Item(Constantes.Tablas.IdRespuestaUsuario.ToString)
                 Dim sentenciaInsert As String = "INSERT INTO " + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + " values(" + idPadre2.ToString + "," + idArbolAyuda.ToString + ",'" + Replace(descripcion, "'", "''") + "'," + 1.ToString + "," + idTexto.ToString + "," + idAudio.ToString + "," + idRespuesta.ToString + ")"
-                Dim rowsAffInsert As Integer = accesoDatos.GrabacionBD(sentenciaInsert)
+                accesoDatos.GrabacionBD(sentenciaInsert)
                 If idPadre2 > 0 Then
                     If Not ExisteNodoPadre(idPadre2) Then
                         GuardarPadreTablaArbol(idPadre2)
@@ -474,7 +473,7 @@ Public Class frmArbol
             Dim dataAdapter As New OleDbDataAdapter(sentencia, conexion)
             Respuesta = New DataSet(Constantes.Respuesta.ToString)
             Respuesta.Reset()
-            Dim registros As Integer = dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
+            dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
             conexion.Close()
         End If
     End Sub
@@ -690,7 +689,7 @@ Public Class frmArbol
     ''' </summary>
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If txtRespuestaCliente.Text.Length > 0 Then
-            Dim proc = Process.Start(txtRespuestaCliente.Text)
+            Process.Start(txtRespuestaCliente.Text)
         End If
     End Sub
 
