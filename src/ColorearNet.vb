@@ -742,12 +742,12 @@ Public Class ColorearNet
                 lista = CType(cntrl, DataGridView)
                 For Each dgrv As DataGridViewColumn In lista.Columns
                     If dgrv.HeaderText.Length > 0 Then
-                        GuradavalorColumnas(dgrv.HeaderText)
+                        GuardaValorColumnas(dgrv.HeaderText)
                     End If
                 Next
             Else
                 If cntrl.Text.Length > 0 Then
-                    GuradavalorColumnas(cntrl.Text)
+                    GuardaValorColumnas(cntrl.Text)
 
                 End If
             End If
@@ -757,7 +757,7 @@ Public Class ColorearNet
     ''' Keeps texts longer than one character that contain "sql" in any letter case. The same text
     ''' is appended again on each painting pass.
     ''' </summary>
-    Private Sub GuradavalorColumnas(nombreforms As String)
+    Private Sub GuardaValorColumnas(nombreforms As String)
         If nombreforms.Length > 1 Then
             Dim expReg As Regex = New Regex("(sql)+")
             Dim matches As MatchCollection = expReg.Matches(LCase(nombreforms))

@@ -205,8 +205,8 @@ Public Class frmArbol
         If AbrirConexionNuevo(conexion) Then
             ' Rows come ordered by idArbolAyuda, so sibling order in the tree follows that id, not
             ' Posicion.
-            Dim sentecia As String = "Select * from " + tablaRespuesta + " where idTipoBase=" + tipoBase.ToString() + " and idRecurso=" + recursos.ToString + " order by idArbolAyuda"
-            Dim dataAdapter As New OleDbDataAdapter(sentecia, conexion)
+            Dim sentencia As String = "Select * from " + tablaRespuesta + " where idTipoBase=" + tipoBase.ToString() + " and idRecurso=" + recursos.ToString + " order by idArbolAyuda"
+            Dim dataAdapter As New OleDbDataAdapter(sentencia, conexion)
             Respuesta = New DataSet(Constantes.Respuesta.ToString)
             ' Fill creates the table under Constantes.Respuesta, the name CargarArbol reads it by.
             Respuesta.Reset()
