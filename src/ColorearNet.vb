@@ -552,7 +552,7 @@ Public Class ColorearNet
                 ' The constructor sets coloracion to False, so every painted control also has its
                 ' texts collected.
                 If Not coloracion Then
-                    Colorearcntr(cntrl)
+                    RecogerTextos(cntrl)
                 End If
             End If
             On Error GoTo 0
@@ -681,7 +681,7 @@ Public Class ColorearNet
 
                 End If
                 If Not coloracion Then
-                    Colorearcntr(cntrl)
+                    RecogerTextos(cntrl)
                 End If
             End If
             On Error GoTo 0
@@ -731,7 +731,7 @@ Public Class ColorearNet
     ''' Controls with these names are skipped. A grid contributes its non-empty column headers, and
     ''' any other control contributes its Text.
     ''' </summary>
-    Private Sub Colorearcntr(ByVal cntrl As Control)
+    Private Sub RecogerTextos(ByVal cntrl As Control)
         Dim lista As DataGridView
         If cntrl.Name = "PnDatosAdicionales" Or cntrl.Name = "SCDerecho" Or cntrl.Name = "Herramientas" Or cntrl.Name = "SCPrincipal" Or cntrl.Name = "PnControlUsuarios" _
             Or cntrl.Name = "PnDatosInforme" Or cntrl.Name = StringTable.GetString(1721) Or cntrl.Name = "Button2" Or cntrl.Name = "SCIzquierdo" Or cntrl.Name = "SCInferior" _

@@ -113,13 +113,13 @@ Public Class NarradorTexto
     End Sub
     Public Function EjecutarConsulta() As String
         Dim conn As OleDb.OleDbConnection = Nothing
-        Dim sql As String
+        Dim tabla As String
         Dim resp As String = ""
-        sql = "Acceso"
+        tabla = "Acceso"
 
         If AbrirConexionNuevo(conn) Then
             ' OLE DB matches each ? by position, not by the parameter name.
-            Dim cmd As New OleDb.OleDbCommand("SELECT [texto_ayuda] from " & sql & " where [id_nodo]=?", conn)
+            Dim cmd As New OleDb.OleDbCommand("SELECT [texto_ayuda] from " & tabla & " where [id_nodo]=?", conn)
             cmd.Parameters.AddWithValue("@id_nodo", id)
             Dim rta As OleDb.OleDbDataReader = cmd.ExecuteReader()
             If rta.Read Then
@@ -150,11 +150,11 @@ Public Class NarradorTexto
     Public Function ejecutarComando() As Boolean
         Dim exito As Boolean = False
 
-        Dim sql As String
+        Dim tabla As String
         Dim conn As OleDb.OleDbConnection = Nothing
-        sql = "Acceso"
+        tabla = "Acceso"
         If AbrirConexionNuevo(conn) Then
-            Dim consulta As String = "UPDATE " & sql & " SET [leido]=Yes WHERE [id_nodo]=?"
+            Dim consulta As String = "UPDATE " & tabla & " SET [leido]=Yes WHERE [id_nodo]=?"
             Dim cmd As New OleDb.OleDbCommand(consulta, conn)
             cmd.Parameters.AddWithValue("@id_nodo", id)
             ' True only when at least one row has this id.

@@ -361,7 +361,7 @@ Public Class frmArbol
             LimpiarFormulario()
             BuscarTablaArbol(txtBuscar.Text.ToLower)
             trvEnlaces.Nodes.Clear()
-            CargarArbol()
+            CargarTablaBusqueda()
             CargarArbol(0, Nothing)
             If trvEnlaces.Nodes.Count > 0 Then
                 lblNoEncontrado.Visible = False
@@ -466,7 +466,7 @@ Public Class frmArbol
     ''' Loads the search table under the same table name as CargarTablas, so CargarArbol(Integer,
     ''' TreeNode) reads either source unchanged.
     ''' </summary>
-    Private Sub CargarArbol()
+    Private Sub CargarTablaBusqueda()
         Dim conexion As OleDbConnection = Nothing
         Dim sentencia As String = Consultas.Seleccionar + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + Consultas.WhereOrder + Constantes.Tablas.idArbolAyuda.ToString
         If AbrirConexionNuevo(conexion) Then
