@@ -790,15 +790,15 @@ Public Class ColorearNet
                 End If
                 ' Double quotes would end the quoted literal in the statement text, so they are
                 ' replaced with Chr(214) first.
-                If Ctx.Contains(Chr(34)) Then
-                    Ctx = Ctx.Replace(Chr(34), Chr(214))
+                If Ctx.Contains(ControlChars.Quote) Then
+                    Ctx = Ctx.Replace(ControlChars.Quote, Chr(214))
                 End If
-                dr = conClass.ConsultaBD("select * from CXC_Csqs where Contexto=""" & Replace(Ctx, Chr(34), Chr(39), 1) & Chr(34))
+                dr = conClass.ConsultaBD("select * from CXC_Csqs where Contexto=""" & Replace(Ctx, ControlChars.Quote, Chr(39), 1) & ControlChars.Quote)
                 ' Only texts not yet in the table are inserted. A repeated text in the list finds
                 ' the row inserted earlier and is skipped.
                 If Not dr.Read Then
                     dr.Close()
-                    conClass.GrabacionBD("insert into cxc_csqs values(" & indice & ",""" & Replace(Ctx, Chr(34), Chr(39), 1) & """)")
+                    conClass.GrabacionBD("insert into cxc_csqs values(" & indice & ",""" & Replace(Ctx, ControlChars.Quote, Chr(39), 1) & """)")
                     indice += 1
                 Else
                     dr.Close()

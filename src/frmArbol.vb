@@ -207,10 +207,10 @@ Public Class frmArbol
             ' Posicion.
             Dim sentencia As String = "Select * from " + tablaRespuesta + " where idTipoBase=" + tipoBase.ToString() + " and idRecurso=" + recursos.ToString + " order by idArbolAyuda"
             Dim dataAdapter As New OleDbDataAdapter(sentencia, conexion)
-            Respuesta = New DataSet(Constantes.Respuesta.ToString)
+            Respuesta = New DataSet(Constantes.Respuesta)
             ' Fill creates the table under Constantes.Respuesta, the name CargarArbol reads it by.
             Respuesta.Reset()
-            dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
+            dataAdapter.Fill(Respuesta, Constantes.Respuesta)
             conexion.Close()
         End If
     End Sub
@@ -221,9 +221,9 @@ Public Class frmArbol
     ''' IdRespuestaUsuario are parsed with Integer.Parse, so a null in any of them throws.
     ''' </summary>
     Private Sub CargarArbol(ByVal idPadre As Integer, ByVal nodo As TreeNode)
-        Dim conjuntoTabla As New DataView(Respuesta.Tables(Constantes.Respuesta.ToString))
+        Dim conjuntoTabla As New DataView(Respuesta.Tables(Constantes.Respuesta))
         ' The filter is the column name, Constantes.Igual and the id, for one parent at a time.
-        conjuntoTabla.RowFilter = Respuesta.Tables(Constantes.Respuesta.ToString).Columns(Constantes.Tablas.IdArbolPadre.ToString).ColumnName & Constantes.Igual & idPadre.ToString()
+        conjuntoTabla.RowFilter = Respuesta.Tables(Constantes.Respuesta).Columns(Constantes.Tablas.IdArbolPadre.ToString).ColumnName & Constantes.Igual & idPadre.ToString()
 
         For Each drView As System.Data.DataRowView In conjuntoTabla
             Dim idTextoInt As Integer = -1
@@ -471,9 +471,9 @@ Public Class frmArbol
         Dim sentencia As String = Consultas.Seleccionar + Constantes.Tablas.ArbolAyudaBusqueda.ToString() + Consultas.WhereOrder + Constantes.Tablas.idArbolAyuda.ToString
         If AbrirConexionNuevo(conexion) Then
             Dim dataAdapter As New OleDbDataAdapter(sentencia, conexion)
-            Respuesta = New DataSet(Constantes.Respuesta.ToString)
+            Respuesta = New DataSet(Constantes.Respuesta)
             Respuesta.Reset()
-            dataAdapter.Fill(Respuesta, Constantes.Respuesta.ToString)
+            dataAdapter.Fill(Respuesta, Constantes.Respuesta)
             conexion.Close()
         End If
     End Sub
@@ -568,7 +568,7 @@ Public Class frmArbol
     Private Sub txtBuscar_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtBuscar.KeyPress
         ' Enter runs the same search as the button. The handler never reads its EventArgs, so
         ' passing Nothing is enough.
-        If e.KeyChar = Convert.ToChar(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             cmdBuscar_Click(cmdBuscar, Nothing)
         End If
     End Sub
